@@ -62,7 +62,7 @@ Public Class TFFileFromString
     End Function
 
     Protected Overrides Function ProcessImportLine(ByVal Line As String, ByVal LineNumber As Integer) As String
-        ' Lines are appended with no line break between them, and no warnings are returned.
-        _FileContents.Append(Line)
+        ' Each line is appended with a CRLF after it, and no warnings are returned.
+        _FileContents.Append(Line & vbCrLf)
     End Function
 End Class

@@ -116,6 +116,7 @@ End Enum
         Try
             sw.Write(ExportContents)
         Catch ex As Exception
+            If CloseOnExit Then sw.Close()
             Throw ex
         End Try
         If CloseOnExit Then
@@ -143,6 +144,7 @@ End Enum
                 RaiseEvent ProgressUpdate(myCounter)
             Next
         Catch ex As Exception
+            sw.Close()
             Throw ex
         End Try
         sw.Close()
@@ -401,6 +403,7 @@ End Enum
         Catch ex As Exception
             If RequiresTransaction Then
             End If
+            Throw
         Finally
             ' Closing the reader closes streamImport as well, including a stream passed in by the
             ' caller.

@@ -148,26 +148,29 @@ Public Class clLogParser
                 _DepositNode = New DepositNode
                 _DepositNode.TimeStacked = New Date(1800, 1, 1).ToString
             End If
-            If Line.IndexOf("|") > 0 Then
+            ' Only a bar before "AddDeposit:" ends the time; in the samples above it comes later.
+            If Line.IndexOf("|") > 0 AndAlso Line.IndexOf("|") < Line.IndexOf("AddDeposit:") Then
                 _DepositNode.TimeDeposited = Line.Substring(0, Line.IndexOf("|")).Trim
             Else
                 _DepositNode.TimeDeposited = Line.Substring(0, Line.IndexOf("M") + 1)
             End If
             ' Names are matched as substrings, so longer names go first: "OneCent" before "One",
-            ' "TwentyFive" before "Twenty" and "Five", and each "...Cent" before its bill name.
+            ' "TwentyFive" before "Twenty" and "Five", and each "...Cent" before its bill name. A bill
+            ' may also be given as a number, as in "AddDeposit:20".
+            Dim Denomination As String = Line.Substring(Line.IndexOf("AddDeposit:") + 11).Split(" "c)(0)
             If Line.IndexOf("OneCent") > 0 Then
                 _BillTotal += 0.01
                 _TransactionTotal += 0.01
                 _Parsed &= "$0.01" & vbCrLf
                 _DepositNode.Bill = "1Cent"
                 _BillCoinTotals.Penny += 1
-            ElseIf Line.IndexOf("One") > 0 Then
+            ElseIf Line.IndexOf("One") > 0 OrElse Denomination = "1" Then
                 _BillTotal += 1
                 _TransactionTotal += 1
                 _Parsed &= "$1" & vbCrLf
                 _DepositNode.Bill = "1"
                 _BillCoinTotals.One += 1
-            ElseIf Line.IndexOf("Two") > 0 Then
+            ElseIf Line.IndexOf("Two") > 0 OrElse Denomination = "2" Then
                 _BillTotal += 2
                 _TransactionTotal += 2
                 _Parsed &= "$2" & vbCrLf
@@ -185,7 +188,7 @@ Public Class clLogParser
                 _Parsed &= "$0.05" & vbCrLf
                 _DepositNode.Bill = "5Cent"
                 _BillCoinTotals.Nickel += 1
-            ElseIf Line.IndexOf("Five") > 0 Then
+            ElseIf Line.IndexOf("Five") > 0 OrElse Denomination = "5" Then
                 _BillTotal += 5
                 _TransactionTotal += 5
                 _Parsed &= "$5" & vbCrLf
@@ -197,13 +200,13 @@ Public Class clLogParser
                 _Parsed &= "$0.10" & vbCrLf
                 _DepositNode.Bill = "10Cent"
                 _BillCoinTotals.Dime += 1
-            ElseIf Line.IndexOf("Ten") > 0 Then
+            ElseIf Line.IndexOf("Ten") > 0 OrElse Denomination = "10" Then
                 _BillTotal += 10
                 _TransactionTotal += 10
                 _Parsed &= "$10" & vbCrLf
                 _DepositNode.Bill = "10"
                 _BillCoinTotals.Ten += 1
-            ElseIf Line.IndexOf("Twenty") > 0 Then
+            ElseIf Line.IndexOf("Twenty") > 0 OrElse Denomination = "20" Then
                 _BillTotal += 20
                 _TransactionTotal += 20
                 _Parsed &= "$20" & vbCrLf
@@ -215,7 +218,7 @@ Public Class clLogParser
                 _Parsed &= "$0.50" & vbCrLf
                 _DepositNode.Bill = "50Cent"
                 _BillCoinTotals.HalfDollar += 1
-            ElseIf Line.IndexOf("Fifty") > 0 Then
+            ElseIf Line.IndexOf("Fifty") > 0 OrElse Denomination = "50" Then
                 _BillTotal += 50
                 _TransactionTotal += 50
                 _Parsed &= "$50" & vbCrLf
@@ -227,7 +230,7 @@ Public Class clLogParser
                 _Parsed &= "$1" & vbCrLf
                 _DepositNode.Bill = "1"
                 _BillCoinTotals.DollarCoin += 1
-            ElseIf Line.IndexOf("Hundred") > 0 Then
+            ElseIf Line.IndexOf("Hundred") > 0 OrElse Denomination = "100" Then
                 _BillTotal += 100
                 _TransactionTotal += 100
                 _Parsed &= "$100" & vbCrLf

@@ -92,6 +92,10 @@ Public Class KioskLogParserTests
         Assert.Equal(1, tree.Nodes.Count)
         Assert.Equal("KioskLog", tree.Nodes(0).Text)
         Assert.Equal(0, tree.Nodes(0).Nodes.Count)
+
+        ' A stacked bill before any inmate is selected fails the parse instead of showing empty totals.
+        Assert.StartsWith("Object reference not set to an instance of an object", ParseWithForm(WriteLog("10/17/2005 2:22:30 PM BillAcceptorStacked:Ten"), tree))
+        Assert.Equal(0, tree.Nodes(0).Nodes.Count)
     End Sub
 
 End Class

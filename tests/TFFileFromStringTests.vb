@@ -10,7 +10,7 @@ Public Class TFFileFromStringTests
 
         file.Import(New MemoryStream(Text.Encoding.ASCII.GetBytes("first" & vbCrLf & "   " & vbCrLf & "second" & vbCrLf)))
 
-        Assert.Equal("firstsecond", file.FileContents)
+        Assert.Equal("first" & vbCrLf & "second" & vbCrLf, file.FileContents)
         Assert.Equal(New Long() {3}, maximums.ToArray())
         Assert.Equal(New Long() {1, 2, 3}, progress.ToArray())
     End Sub

@@ -7,9 +7,9 @@ Public Class clLogParserTests
     End Function
 
     <Fact>
-    Public Sub AddDeposit_MatchesLongerDenominationNamesFirst()
+    Public Sub AddDeposit_MatchesLongerDenominationNamesFirstAndBillNumbers()
         Dim names() As String = {"OneCent", "One", "Two", "TwentyFive", "FiveCent", "Five", "TenCent", "Ten",
-                                 "Twenty", "FiftyCent", "Fifty", "HundredCent", "Hundred"}
+                                 "Twenty", "FiftyCent", "Fifty", "HundredCent", "Hundred", "1", "2", "5", "10", "20", "50", "100"}
         Dim lines As New List(Of String)
         lines.Add("10/17/2005 2:20:00 PM Touch :ID 1 Selected")
         For Each name As String In names
@@ -18,11 +18,11 @@ Public Class clLogParserTests
         Dim parser As clLogParser = Parse(lines.ToArray())
 
         Assert.Equal(
-            "$1.00 (Bill): 1" & vbCrLf & "$2.00: 1" & vbCrLf & "$5.00: 1" & vbCrLf & "$10.00: 1" & vbCrLf &
-            "$20.00: 1" & vbCrLf & "$50.00: 1" & vbCrLf & "$100.00: 1" & vbCrLf & "$0.01: 1" & vbCrLf &
+            "$1.00 (Bill): 2" & vbCrLf & "$2.00: 2" & vbCrLf & "$5.00: 2" & vbCrLf & "$10.00: 2" & vbCrLf &
+            "$20.00: 2" & vbCrLf & "$50.00: 2" & vbCrLf & "$100.00: 2" & vbCrLf & "$0.01: 1" & vbCrLf &
             "$0.05: 1" & vbCrLf & "$0.10: 1" & vbCrLf & "$0.25: 1" & vbCrLf & "$0.50: 1" & vbCrLf &
             "$1.00 (Coin): 1", parser.GetBillCoinTotalsString)
-        Assert.EndsWith("File complete.  13 bills stacked for a total of $189.91 dollar(s).", parser._Parsed)
+        Assert.EndsWith("File complete.  20 bills stacked for a total of $377.91 dollar(s).", parser._Parsed)
     End Sub
 
     <Fact>
