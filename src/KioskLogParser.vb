@@ -26,7 +26,6 @@ Public Class KioskLogParser
 		Dim myOutput As String = ""
 		treeDeposits.Nodes.Clear()
 		Dim myDepositNode As clLogParser.DepositNode
-		Dim myInmateNode As clLogParser.InmateNode
 
 		Try
 			myLogParser = New clLogParser
