@@ -5,10 +5,10 @@ Public Class KioskLogParserTests
 
     Private Shared Function ParseWithForm(ByVal FileName As String, ByRef Tree As TreeView) As String
         Dim frm As New KioskLogParser
-        CType(frm.Controls.Find("txtFileName", True)(0), TextBox).Text = FileName
+        frm.Controls.Find("txtFileName", True)(0).Text = FileName
         frm.btnParse_Click(frm.Controls.Find("btnParse", True)(0), EventArgs.Empty)
         Tree = CType(frm.Controls.Find("treeDeposits", True)(0), TreeView)
-        Return CType(frm.Controls.Find("txtOutput", True)(0), TextBox).Text
+        Return frm.Controls.Find("txtOutput", True)(0).Text
     End Function
 
     Private Shared Function WriteLog(ByVal ParamArray Lines() As String) As String

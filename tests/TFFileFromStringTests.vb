@@ -20,9 +20,9 @@ Public Class TFFileFromStringTests
         Dim file As New TFFileFromString
         file.FileName = IO.Path.GetTempFileName()
         file.FileContents = "a;b" & vbCrLf
-        Dim target As Stream = New MemoryStream
+        Dim target As New MemoryStream
         file.ExportFile(target)
-        Assert.Equal("a;b" & vbCrLf, Text.Encoding.UTF8.GetString(CType(target, MemoryStream).ToArray()).TrimStart(ChrW(&HFEFF)))
+        Assert.Equal("a;b" & vbCrLf, Text.Encoding.UTF8.GetString(target.ToArray()).TrimStart(ChrW(&HFEFF)))
 
         file.ExportTestFile(3)
         Assert.Equal(New String() {"Test line", "Test line", "Test line"}, IO.File.ReadAllLines(file.FileName))
